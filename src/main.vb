@@ -407,7 +407,7 @@ Oops:
             Dim NewVersion As String
             Dim answer As Integer
 
-            Const UpdateUrl As String = "http://www.updates.example/files/N1MM_ClubLogGatewayVer.txt"
+            Dim UpdateUrl As String = GetSettings("UpdateURL", "http://www.updates.example/files") & "/N1MM_ClubLogGatewayVer.txt"
 
 
             CurrentVersion = Application.ProductVersion
@@ -441,7 +441,7 @@ Oops:
 
                     If answer <> vbCancel Then
 
-                        SafeNativeMethods.ShellExecuteA(Me.Handle, "open", "http://www.updates.example/files/N1MM_ClubLogGateway.msi", "", "", 1)
+                        SafeNativeMethods.ShellExecuteA(Me.Handle, "open", GetSettings("UpdateURL", "http://www.updates.example/files") & "/N1MM_ClubLogGateway.msi", "", "", 1)
                         Me.Close()
 
                     End If

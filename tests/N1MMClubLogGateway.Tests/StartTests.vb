@@ -1,0 +1,61 @@
+''' <summary>J1 start, J15 About, J16 update check.</summary>
+Public Class StartTests
+
+    <Fact>
+    Public Sub FirstStartWritesDefaultIniAndStartsListening()
+        ResetFiles()
+        Using Closer As New DialogCloser
+            Dim Form = ShowForm()
+            Try
+                Assert.StartsWith("[Settings]" & vbCrLf & "ClubLogEmailAddress=Not Set" & vbCrLf, IniText())
+                Assert.Contains("UDPPort=12060", IniText())
+                Assert.Equal("STOP", Form.Button_start.Text)
+                Assert.NotNull(Form.receivingUdpClient)
+                Assert.Equal(12060, CType(Form.receivingUdpClient.Client.LocalEndPoint, Net.IPEndPoint).Port)
+            Finally
+                Form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheVersion()
+        Using Peer As New HttpPeer(Function(p, b) Tuple.Create(200, "1.0.0")), Closer As New DialogCloser
+            ResetFiles("UpdateURL=" & Peer.Url & "/files")
+            Dim Form = ShowForm()
+            Try
+                Form.mnuAbout.PerformClick()
+                Dim Version = GetType(N1MMClubLogGateway.frmMain).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyInformationalVersionAttribute), False)(0).InformationalVersion
+                Assert.Contains("Version " & Version, Closer.Texts.Single)
+            Finally
+                Form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SameVersionSaysNoUpdate()
+        Using Peer As New HttpPeer(Function(p, b) Tuple.Create(200, "1.0.0"))
+            ResetFiles("UpdateURL=" & Peer.Url & "/files")
+            Dim Form = ShowForm()
+            Try
+                Assert.Equal("/files/N1MM_ClubLogGatewayVer.txt ", Peer.Requests.Single)
+                Assert.Equal("There is no Update available!", Form.Panel1.Text)
+            Finally
+                Form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewerVersionOffersTheDownloadAndCloses()
+        Using Peer As New HttpPeer(Function(p, b) Tuple.Create(200, "9.9.9")), Closer As New DialogCloser(DialogResult.Yes)
+            ResetFiles("UpdateURL=" & Peer.Url & "/files")
+            Dim Form = ShowForm()
+            Assert.Contains("UPDATE Available", Closer.Texts(0))
+            Assert.Contains("will close", Closer.Texts(1))
+            Assert.True(PumpUntil(Function() Not Form.Visible))
+        End Using
+    End Sub
+
+End Class
