@@ -169,7 +169,7 @@ Partial Public Class frmMain
 
             If SafeNativeMethods.DebugEnabled Then SaveSettings("LogRecord ADIF Sent to ClubLog  -> ", LogRecord, True)
 
-            Dim URL As String = "https://clublog.org/realtime.php"
+            Dim URL As String = GetSettings("ClubLogURL", "https://clublog.org") & "/realtime.php"
 
             Dim d = CType(WebRequest.Create(URL), HttpWebRequest)
 

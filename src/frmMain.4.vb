@@ -15,7 +15,7 @@ Partial Public Class frmMain
     Private BundlesUploaded As Integer
     Private BundleUploadSize As Integer
     Private CurrnetBundlesQsosFilemane As String
-    Private N1MMData As DataSet
+    Private N1MMData As New DataSet
     Private Shared HostIP As IPAddress
     Public AppPath As String
 
@@ -180,7 +180,7 @@ Partial Public Class frmMain
         Dim Response As Integer
         Dim ResponseMessage As String
         Dim ResponseStatus As Integer
-        Dim lWebUrl As String = "https://clublog.org/putlogs.php"
+        Dim lWebUrl As String = GetSettings("ClubLogURL", "https://clublog.org") & "/putlogs.php"
         Dim lResponseCode As String
         Dim lOKreponseReceived As Boolean = False
 

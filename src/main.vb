@@ -328,7 +328,7 @@ Partial Public Class frmMain
    Friend WithEvents DequeueBackupTimer As System.Windows.Forms.Timer
    Friend WithEvents DequeueTimer As System.Windows.Forms.Timer
    Dim DequeueinProgress As Boolean
-   Dim MessageBufferArray() As GrittyMessage
+   Dim MessageBufferArray(64) As GrittyMessage
    Dim MessageBufferOutPtr As Integer
    Dim MessageBufferInPtr As Integer
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog

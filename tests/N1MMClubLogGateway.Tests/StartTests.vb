@@ -5,16 +5,13 @@ Public Class StartTests
     Public Sub FirstStartWritesDefaultIniAndStartsListening()
         ResetFiles()
         Using Closer As New DialogCloser
-            Dim Form = ShowForm()
-            Try
+            WithForm(Sub(Form)
                 Assert.StartsWith("[Settings]" & vbCrLf & "ClubLogEmailAddress=Not Set" & vbCrLf, IniText())
                 Assert.Contains("UDPPort=12060", IniText())
                 Assert.Equal("STOP", Form.Button_start.Text)
                 Assert.NotNull(Form.receivingUdpClient)
                 Assert.Equal(12060, CType(Form.receivingUdpClient.Client.LocalEndPoint, Net.IPEndPoint).Port)
-            Finally
-                Form.Close()
-            End Try
+            End Sub)
         End Using
     End Sub
 
@@ -22,14 +19,11 @@ Public Class StartTests
     Public Sub AboutShowsTheVersion()
         Using Peer As New HttpPeer(Function(p, b) Tuple.Create(200, "1.0.0")), Closer As New DialogCloser
             ResetFiles("UpdateURL=" & Peer.Url & "/files")
-            Dim Form = ShowForm()
-            Try
+            WithForm(Sub(Form)
                 Form.mnuAbout.PerformClick()
                 Dim Version = GetType(N1MMClubLogGateway.frmMain).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyInformationalVersionAttribute), False)(0).InformationalVersion
                 Assert.Contains("Version " & Version, Closer.Texts.Single)
-            Finally
-                Form.Close()
-            End Try
+            End Sub)
         End Using
     End Sub
 
@@ -37,13 +31,10 @@ Public Class StartTests
     Public Sub SameVersionSaysNoUpdate()
         Using Peer As New HttpPeer(Function(p, b) Tuple.Create(200, "1.0.0"))
             ResetFiles("UpdateURL=" & Peer.Url & "/files")
-            Dim Form = ShowForm()
-            Try
+            WithForm(Sub(Form)
                 Assert.Equal("/files/N1MM_ClubLogGatewayVer.txt ", Peer.Requests.Single)
                 Assert.Equal("There is no Update available!", Form.Panel1.Text)
-            Finally
-                Form.Close()
-            End Try
+            End Sub)
         End Using
     End Sub
 

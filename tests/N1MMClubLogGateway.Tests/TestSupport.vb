@@ -15,6 +15,8 @@ Friend Module TestSupport
     Public ReadOnly AppDir As String = New FileInfo(Application.ExecutablePath).DirectoryName
     Public ReadOnly IniFile As String = Path.Combine(AppDir, "N1MM_ClubLog_Gateway.ini")
 
+    Public ReadOnly SamplesDir As String = Path.Combine(Path.GetDirectoryName(New Uri(GetType(TestSupport).Assembly.CodeBase).LocalPath), "samples")
+
     Public Function AppFile(ByVal Name As String) As String
         Return Path.Combine(AppDir, Name)
     End Function
@@ -36,12 +38,46 @@ Friend Module TestSupport
         Return File.ReadAllText(IniFile)
     End Function
 
+    ''' <summary>
+    ''' The settings that point the program at Peer and log in as the test account.
+    ''' </summary>
+    Public Function ClubLogSettings(ByVal Peer As HttpPeer, ParamArray More() As String) As String()
+        Return {"UpdateURL=" & Peer.Url & "/files", "ClubLogURL=" & Peer.Url, "ClubLogEmailAddress=me@example.org", "ClubLogCallsign=W1AW", "ClubLogPassword=secret", "ShowResults=False"}.Concat(More).ToArray
+    End Function
+
+    ''' <summary>Answers the update check with version 1.0.0 and ClubLog with Status and Text.</summary>
+    Public Function ClubLogReply(ByVal Status As Integer, ByVal Text As String) As Func(Of String, String, Tuple(Of Integer, String))
+        Return Function(RequestPath, Body) If(RequestPath.EndsWith(".txt"), Tuple.Create(200, "1.0.0"), Tuple.Create(Status, Text))
+    End Function
+
+    Public Function Sample(ByVal Name As String) As String
+        Return File.ReadAllText(Path.Combine(SamplesDir, Name & ".xml"))
+    End Function
+
+    ''' <summary>Sends Text as one UDP datagram, as N1MM Logger broadcasts a contact.</summary>
+    Public Sub Broadcast(ByVal Text As String, Optional ByVal Port As Integer = 12060)
+        Using Client As New UdpClient
+            Dim Bytes = Encoding.ASCII.GetBytes(Text)
+            Client.Send(Bytes, Bytes.Length, "127.0.0.1", Port)
+        End Using
+    End Sub
+
     Public Function ShowForm() As N1MMClubLogGateway.frmMain
         Dim Form As New N1MMClubLogGateway.frmMain
         Form.Show()
         Pump(300)
         Return Form
     End Function
+
+    ''' <summary>Shows the main form, runs Body with it and closes it.</summary>
+    Public Sub WithForm(ByVal Body As Action(Of N1MMClubLogGateway.frmMain))
+        Dim Form = ShowForm()
+        Try
+            Body(Form)
+        Finally
+            Form.Close()
+        End Try
+    End Sub
 
     Public Sub Pump(ByVal Milliseconds As Integer)
         PumpUntil(Function() False, Milliseconds)
@@ -116,6 +152,14 @@ Friend Class HttpPeer
 
     Public ReadOnly Port As Integer = FreePort()
     Public ReadOnly Requests As New List(Of String)
+    ''' <summary>The requests other than the update check.</summary>
+    Public ReadOnly Property Posts As List(Of String)
+        Get
+            SyncLock Requests
+                Return Requests.Where(Function(r) Not r.StartsWith("/files/")).ToList
+            End SyncLock
+        End Get
+    End Property
     Public Reply As Func(Of String, String, Tuple(Of Integer, String))
     Private ReadOnly Listener As New HttpListener
 
