@@ -179,7 +179,7 @@ Partial Public Class frmMain
 
             txtTotalQSOUploaded.Text = GetSettings("TotalRecordsUploaded", "0")
             TotalQsos = CInt(Val(txtTotalQSOUploaded.Text))
-            If Dir(ErrorLogFilename) <> "" Or Dir(NonUploadedQsosLogFilename) <> "" Then
+            If Dir(ErrorLogFilename) = "" And Dir(NonUploadedQsosLogFilename) = "" Then
                 mnuError.Visible = False
                 Timer1.Enabled = False
             Else

@@ -22,7 +22,7 @@ Public Class ContactTests
     <InlineData(False)>
     Public Sub FailedUploadKeepsTheRecordAndLogsTheError(ByVal ServerAnswers As Boolean)
         Using Peer As New HttpPeer(ClubLogReply(400, "Record has no BAND"))
-            ResetFiles(ClubLogSettings(Peer, If(ServerAnswers, "", "ClubLogURL=http://127.0.0.1:" & FreePort())))
+            ResetFiles(If(ServerAnswers, ClubLogSettings(Peer), ClubLogSettings(Peer, "ClubLogURL=http://127.0.0.1:" & FreePort())))
             WithForm(Sub(Form)
                 Broadcast(Sample("contactinfo"))
                 Assert.True(PumpUntil(Function() File.Exists(AppFile("ErrorLog.txt"))))
@@ -30,6 +30,7 @@ Public Class ContactTests
                 Assert.Contains("Club Log Error Message Returned", File.ReadAllText(AppFile("ErrorLog.txt")))
                 Assert.True(Form.mnuError.Visible)
                 Assert.Equal("0", Form.txtTotalQSOUploaded.Text)
+                Assert.Equal(If(ServerAnswers, 1, 0), Peer.Posts.Count)
             End Sub)
         End Using
     End Sub

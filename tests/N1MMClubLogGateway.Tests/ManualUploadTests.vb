@@ -17,7 +17,7 @@ Public Class ManualUploadTests
     <Fact>
     Public Sub SuccessShowsTheReplyAndMayDeleteTheFile()
         Using Peer As New HttpPeer(ClubLogReply(200, "Upload accepted: 1 QSO")), Closer As New DialogCloser(DialogResult.Yes)
-            ResetFiles(ClubLogSettings(Peer).Select(Function(l) l.Replace("ShowResults=False", "ShowResults=True")).ToArray)
+            ResetFiles(ClubLogSettings(Peer, "ShowResults=True"))
             WithForm(Sub(Form)
                 ChooseFile(Form)
                 Form.cmbProcessandUpload.PerformClick()

@@ -23,6 +23,8 @@ Public Class StartTests
                 Form.mnuAbout.PerformClick()
                 Dim Version = GetType(N1MMClubLogGateway.frmMain).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyInformationalVersionAttribute), False)(0).InformationalVersion
                 Assert.Contains("Version " & Version, Closer.Texts.Single)
+                ' While the About form exists the port box is not checked; the other tests need it gone.
+                N1MMClubLogGateway.My.MyProject.Forms.About = Nothing
             End Sub)
         End Using
     End Sub

@@ -39,10 +39,16 @@ Friend Module TestSupport
     End Function
 
     ''' <summary>
-    ''' The settings that point the program at Peer and log in as the test account.
+    ''' The settings that point the program at Peer and log in as the test account; each of Replacements
+    ''' replaces the setting of the same name.
     ''' </summary>
-    Public Function ClubLogSettings(ByVal Peer As HttpPeer, ParamArray More() As String) As String()
-        Return {"UpdateURL=" & Peer.Url & "/files", "ClubLogURL=" & Peer.Url, "ClubLogEmailAddress=me@example.org", "ClubLogCallsign=W1AW", "ClubLogPassword=secret", "ShowResults=False"}.Concat(More).ToArray
+    Public Function ClubLogSettings(ByVal Peer As HttpPeer, ParamArray Replacements() As String) As String()
+        Dim Lines As New List(Of String) From {"UpdateURL=" & Peer.Url & "/files", "ClubLogURL=" & Peer.Url, "ClubLogEmailAddress=me@example.org", "ClubLogCallsign=W1AW", "ClubLogPassword=secret", "ShowResults=False"}
+        For Each Line In Replacements
+            Lines.RemoveAll(Function(l) l.Split("="c)(0) = Line.Split("="c)(0))
+            Lines.Add(Line)
+        Next
+        Return Lines.ToArray
     End Function
 
     ''' <summary>Answers the update check with version 1.0.0 and ClubLog with Status and Text.</summary>
