@@ -361,11 +361,13 @@ Partial Public Class frmMain
             ' broadcast does not survive.
             Dim returnData As String = Encoding.ASCII.GetString(receiveBytes, 0, receiveBytes.Length)
 
-            txtResult.Text = ""
-            txtResult.AppendText(Now() & ":" & Now().Millisecond & " - From " & LocalHostEndPoint.ToString() & vbCrLf & returnData)
+            Me.Invoke(Sub()
+                          txtResult.Text = ""
+                          txtResult.AppendText(Now() & ":" & Now().Millisecond & " - From " & LocalHostEndPoint.ToString() & vbCrLf & returnData)
 
-            UDPDataArrival(returnData)
-            Application.DoEvents()
+                          UDPDataArrival(returnData)
+                          Application.DoEvents()
+                      End Sub)
         Catch
         End Try
 

@@ -116,6 +116,14 @@ Public Class ContactTests
                 Assert.Equal("STOP", Form.Button_start.Text)
                 Broadcast(Sample("contactinfo"), NewPort)
                 Assert.True(PumpUntil(Function() Peer.Posts.Count = 1))
+
+                For Round As Integer = 2 To 6
+                    Form.Button_start.PerformClick()
+                    Form.Button_start.PerformClick()
+                    Broadcast(Sample("contactinfo").Replace("18:43:38", "18:43:4" & Round), NewPort)
+                    Dim Expected As Integer = Round
+                    Assert.True(PumpUntil(Function() Peer.Posts.Count = Expected))
+                Next
             End Sub)
         End Using
     End Sub
