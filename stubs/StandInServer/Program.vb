@@ -17,14 +17,13 @@ Module Program
     Private Version, Email, Password, Callsign As String
     Private ReadOnly Qsos As New Dictionary(Of String, String)
     Private ReadOnly FileChecksums As New HashSet(Of String)
+    Private ReadOnly KeyFields() As String = {"CALL", "QSO_DATE", "TIME_ON", "BAND"}
 
     Sub Main(ByVal args() As String)
         Version = args(1)
-        If args.Length >= 5 Then
-            Email = args(2)
-            Password = args(3)
-            Callsign = args(4)
-        End If
+        Email = args(2)
+        Password = args(3)
+        Callsign = args(4)
         Dim Listener As New HttpListener
         Listener.Prefixes.Add("http://127.0.0.1:" & args(0) & "/")
         Listener.Start()
@@ -69,14 +68,14 @@ Module Program
         Dim Records = AdifRecords(If(Fields.ContainsKey("adif"), Fields("adif"), ""))
         If Records.Count <> 1 Then Return Tuple.Create(400, "Expected one ADIF record, got " & Records.Count)
         Dim Record = Records(0)
-        For Each Name In {"CALL", "QSO_DATE", "TIME_ON", "BAND"}
+        For Each Name In KeyFields
             If Not Record.ContainsKey(Name) Then Return Tuple.Create(400, "Record has no " & Name)
         Next
-        Dim QsoKey As String = Record("CALL") & "|" & Record("QSO_DATE") & "|" & Record("TIME_ON") & "|" & Record("BAND")
+        Dim Key As String = QsoKey(Record)
         Dim Text As String = AdifText(Record)
-        If Qsos.ContainsKey(QsoKey) AndAlso Qsos(QsoKey) = Text Then Return Tuple.Create(200, "Duplicate")
-        Dim Answer As String = If(Qsos.ContainsKey(QsoKey), "Modified", "OK")
-        Qsos(QsoKey) = Text
+        If Qsos.ContainsKey(Key) AndAlso Qsos(Key) = Text Then Return Tuple.Create(200, "Duplicate")
+        Dim Answer As String = If(Qsos.ContainsKey(Key), "Modified", "OK")
+        Qsos(Key) = Text
         Console.WriteLine("Stored QSO: " & Text)
         Return Tuple.Create(200, Answer)
     End Function
@@ -93,7 +92,7 @@ Module Program
         Dim Records = AdifRecords(Fields("file"))
         For Each Record In Records
             Dim Text As String = AdifText(Record)
-            Qsos(String.Join("|", {"CALL", "QSO_DATE", "TIME_ON", "BAND"}.Select(Function(n) If(Record.ContainsKey(n), Record(n), "")))) = Text
+            Qsos(QsoKey(Record)) = Text
             Console.WriteLine("Stored QSO: " & Text)
         Next
         Return Tuple.Create(200, "Upload accepted: " & Records.Count & " QSO records processed")
@@ -118,6 +117,10 @@ Module Program
             Tag = TagPattern.Match(Adif, ValueStart + Length)
         Loop
         Return Records
+    End Function
+
+    Private Function QsoKey(ByVal Record As Dictionary(Of String, String)) As String
+        Return String.Join("|", KeyFields.Select(Function(n) If(Record.ContainsKey(n), Record(n), "")))
     End Function
 
     Private Function AdifText(ByVal Record As Dictionary(Of String, String)) As String
