@@ -330,7 +330,8 @@ Partial Public Class frmMain
             Timer1.Enabled = True
 
         Catch ex As Exception
-            ErrorLog("Error - ErrorLog", Err.Description & "   " & Err.Erl)
+            ' The log itself cannot be written, so the error is shown instead of logged.
+            MsgBox("Error Writing to Log File. " & ex.Message)
         End Try
 
     End Sub

@@ -37,6 +37,19 @@ Public Class ErrorLogTests
     End Sub
 
     <Fact>
+    Public Sub ErrorLogThatCannotBeWrittenIsShown()
+        Using Peer As New HttpPeer(ClubLogReply(200, "OK")), Closer As New DialogCloser
+            ResetFiles("UpdateURL=" & Peer.Url & "/files")
+            WithForm(Sub(Form)
+                Using Lock As New FileStream(AppFile("ErrorLog.txt"), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+                    Form.ErrorLog("Club Log Error Message Returned", "detail")
+                End Using
+                Assert.Contains("Error Writing to Log File.", Closer.Texts.Single)
+            End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ErrorFlashesUntilTheFormIsClicked()
         Using Peer As New HttpPeer(ClubLogReply(200, "OK"))
             ResetFiles("UpdateURL=" & Peer.Url & "/files")
