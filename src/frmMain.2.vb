@@ -175,9 +175,8 @@ Partial Public Class frmMain
 
             d.Method = "POST"
             d.ContentType = "application/x-www-form-urlencoded"
-            ' Only the password is URL-encoded here. The other fields and LogRecord go into the
-            ' body as they are.
-            PostString = "email=" & txtClubLogEmailAddress.Text & "&password=" & System.Net.WebUtility.UrlEncode(txtClubLogPassword.Text) & "&callsign=" & txtClubLogCallsign.Text & "&api=YOUR_CLUBLOG_API_KEY&adif=" & LogRecord
+            ' Each field is URL-encoded, so "+", "&" and "%" in a value reach the server as typed.
+            PostString = "email=" & System.Net.WebUtility.UrlEncode(txtClubLogEmailAddress.Text) & "&password=" & System.Net.WebUtility.UrlEncode(txtClubLogPassword.Text) & "&callsign=" & System.Net.WebUtility.UrlEncode(txtClubLogCallsign.Text) & "&api=YOUR_CLUBLOG_API_KEY&adif=" & System.Net.WebUtility.UrlEncode(LogRecord)
 
             If SafeNativeMethods.DebugEnabled Then SaveSettings("Post String Sent to ClubLog  -> ", HidePassword(PostString), True)
 

@@ -176,7 +176,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Public Sub UploadToClubLog()
+    Public Function UploadToClubLog() As Boolean
         Dim Response As Integer
         Dim ResponseMessage As String
         Dim ResponseStatus As Integer
@@ -239,7 +239,7 @@ Partial Public Class frmMain
                     Panel1.Text = "Uploading Data Returned Error's"
                     ErrorLog("Club Log Error Message Returned", Str(lResponseCode) & vbCrLf & ResponseMessage)
                     mnuError.Visible = True
-                    Exit Sub
+                    Exit Function
                 Else
                     ResponseMessage = response_text
                     If ShowResults Then
@@ -267,23 +267,25 @@ Partial Public Class frmMain
                     End If
                     ' Error paths exit before the code below, so the path textbox keeps the failed
                     ' file name.
-                    Exit Sub
+                    Exit Function
                 Else
                     ResponseMessage = response_text
                     MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & ResponseMessage & vbCrLf & vbCrLf & "Please wait for a few minutes and try the upload again." & vbCrLf & " If the problem continues try going to the Club Log website" & vbCrLf & "and try uploading it there.." & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
                     ErrorLog("Club Log Upload Error2", lResponseCode & vbCrLf & ResponseMessage)
                     Panel1.Text = "Uploading Data Returned Error's"
-                    Exit Sub
+                    Exit Function
                 End If
 
             End If
+            ' Only a 200 reply gets here. Every failure above returns False.
+            UploadToClubLog = True
 
             ' Bundle files are not offered for deletion. BundleQsos renames them after this
             ' returns.
             If UploadMethod <> "Single" Then
                 txtUploadADIFPathClubLog.Text = ""
                 Panel1.Text = ""
-                Exit Sub
+                Exit Function
             End If
 
             Response = MsgBox("Would you like to delete " & vbCrLf & txtUploadADIFPathClubLog.Text & " ?", MsgBoxStyle.YesNo)
@@ -294,10 +296,12 @@ Partial Public Class frmMain
             txtUploadADIFPathClubLog.Text = ""
             Panel1.Text = ""
         Catch
+            UploadProgressBar.Visible = False
+            UploadProgressbartext.Visible = False
             ErrorLog("Error- Main.UploadToClubLog", Err.Description & "     " & Err.Erl)
         End Try
 
-    End Sub
+    End Function
 
     Private Sub Button_start_Click(sender As Object, e As EventArgs) Handles Button_start.Click
         Dim LocalHostEndPoint As IPEndPoint
@@ -578,24 +582,27 @@ Partial Public Class frmMain
                     ' UploadToClubLog reads the file path from this textbox, so it must be set
                     ' before the call.
                     txtUploadADIFPathClubLog.Text = BundledQsosFileName
-                    ' UploadToClubLog reports failures only through message boxes and the error
-                    ' log. Execution continues below either way.
-                    UploadToClubLog()
-                    QsosBundled = 0
-                    txtQsosBundled.Text = Str(QsosBundled)
-                    BundlesUploaded = BundlesUploaded + 1
-                    txtBundlesUploaded.Text = BundlesUploaded
-                    lNewADIFPathName = Path.GetFileNameWithoutExtension(BundledQsosFileName)
-                    lNewADIFPathName = lNewADIFPathName & "Uploaded.ADI"
-                    ' RenameFile takes a file name only, so the file stays in its folder as
-                    ' "…Uploaded.ADI". If that name already exists, it throws into the Catch
-                    ' below.
-                    My.Computer.FileSystem.RenameFile(BundledQsosFileName, lNewADIFPathName)
-                    ' Clearing the name makes the next QSO start a new file. That file is numbered
-                    ' from the incremented BundlesUploaded.
-                    CurrnetBundlesQsosFilemane = ""
-                    SaveSettings("CurrentBundledQsosFilename", "", False)
-                    BundledQsosFileName = ""
+                    ' A failed upload keeps the bundle and its count, so the next QSO tries the
+                    ' upload again.
+                    If UploadToClubLog() Then
+                        QsosBundled = 0
+                        txtQsosBundled.Text = Str(QsosBundled)
+                        BundlesUploaded = BundlesUploaded + 1
+                        txtBundlesUploaded.Text = BundlesUploaded
+                        lNewADIFPathName = Path.GetFileNameWithoutExtension(BundledQsosFileName)
+                        lNewADIFPathName = lNewADIFPathName & "Uploaded.ADI"
+                        ' RenameFile takes a file name only, so the file stays in its folder as
+                        ' "…Uploaded.ADI". If that name already exists, it throws into the Catch
+                        ' below.
+                        My.Computer.FileSystem.RenameFile(BundledQsosFileName, lNewADIFPathName)
+                        ' Clearing the name makes the next QSO start a new file. That file is numbered
+                        ' from the incremented BundlesUploaded.
+                        CurrnetBundlesQsosFilemane = ""
+                        SaveSettings("CurrentBundledQsosFilename", "", False)
+                        BundledQsosFileName = ""
+                    Else
+                        txtQsosBundled.Text = Str(QsosBundled)
+                    End If
                 Else
                     txtQsosBundled.Text = Str(QsosBundled)
                 End If
