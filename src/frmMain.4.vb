@@ -16,7 +16,7 @@ Partial Public Class frmMain
     Private BundleUploadSize As Integer
     Private CurrnetBundlesQsosFilemane As String
     Private N1MMData As New DataSet
-    Private Shared HostIP As IPAddress
+    Private Shared HostIP As IPAddress = IPAddress.Any
     Public AppPath As String
 
     Public RemoteIpEndPoint As IPEndPoint
@@ -309,8 +309,8 @@ Partial Public Class frmMain
         Try
             If Button_start.Text = "Start" Then
                 UDPPort = txtPort.Text
-                ' With "Any", HostIP keeps whatever value it already holds. HostIP.ToString below
-                ' needs it to be set by this point.
+                ' With "Any", HostIP keeps whatever value it already holds, IPAddress.Any until an
+                ' address is parsed.
                 If txtIPAddress.Text <> "Any" Then
                     Try
                         HostIP = IPAddress.Parse(txtIPAddress.Text)

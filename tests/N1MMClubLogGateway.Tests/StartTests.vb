@@ -15,6 +15,25 @@ Public Class StartTests
         End Using
     End Sub
 
+    ''' <summary>The address is shared by every window of a process, so a first start needs a process of its own.</summary>
+    <Fact>
+    Public Sub FirstStartWithAnyAddressListens()
+        Using Peer As New HttpPeer(ClubLogReply(200, "OK"))
+            Dim ProgramDir As String = Path.GetDirectoryName(SamplesDir)
+            Dim Port As Integer = FreePort()
+            File.WriteAllLines(Path.Combine(ProgramDir, "N1MM_ClubLog_Gateway.ini"), ClubLogSettings(Peer, "IPAddress=Any", "UDPPort=" & Port).Prepend("[Settings]"))
+            Using Program = Process.Start(New ProcessStartInfo("mono", "N1MMClubLogGateway.exe") With {.WorkingDirectory = ProgramDir, .UseShellExecute = False})
+                Try
+                    Assert.True(PumpUntil(Function() Peer.Requests.Count = 1, 30000))
+                    Broadcast(Sample("contactinfo"), Port)
+                    Assert.True(PumpUntil(Function() Peer.Posts.Count = 1, 10000))
+                Finally
+                    Program.Kill()
+                End Try
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AboutShowsTheVersion()
         Using Peer As New HttpPeer(Function(p, b) Tuple.Create(200, "1.0.0")), Closer As New DialogCloser
