@@ -207,10 +207,12 @@ Partial Public Class frmMain
 
             If SafeNativeMethods.DebugEnabled Then SaveSettings("ReadStream set  -> ", "", True)
 
-            XMLresponse = (readStream2.ReadToEnd()).ToString
-
-            respose2.Close()
-            readStream2.Close()
+            Try
+                XMLresponse = (readStream2.ReadToEnd()).ToString
+            Finally
+                respose2.Close()
+                readStream2.Close()
+            End Try
 
             If SafeNativeMethods.DebugEnabled Then SaveSettings("ClubLog RT Upload Returned  -> ", XMLresponse, True)
 
@@ -264,7 +266,7 @@ Partial Public Class frmMain
 
             With OpenFileDialog1
                 .Title = "Select ADIF file to Process Path"
-                .InitialDirectory = Application.ExecutablePath
+                .InitialDirectory = AppPath
                 .Filter = "ADIF (*.adi) | *.adi|All files (*.*)|*.*"
                 .FileName = ""
                 If .ShowDialog() = Windows.Forms.DialogResult.OK Then

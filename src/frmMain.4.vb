@@ -622,9 +622,9 @@ Partial Public Class frmMain
     Public Function CountBundledQsos(ByVal fname As String) As Integer
         Dim lBundledQsos As Integer = 0
         Dim content As String = System.IO.File.ReadAllText(fname)
-        ' "." does not match a newline here, so a record is counted only if <CALL through <EOR>
-        ' lie on one line. The lazy match stops at the first <EOR>.
-        Dim lMatchCollection As MatchCollection = Regex.Matches(content, "(?=<CALL).+?(<EOR>)", RegexOptions.IgnoreCase)
+        ' Singleline lets "." match a newline, so a record may span lines. The lazy match stops at
+        ' the first <EOR>.
+        Dim lMatchCollection As MatchCollection = Regex.Matches(content, "(?=<CALL).+?(<EOR>)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         lBundledQsos = lMatchCollection.Count
 
         Debug.Print(Str(lBundledQsos))

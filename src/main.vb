@@ -259,7 +259,7 @@ Partial Public Class frmMain
       Try
          With OpenFileDialog1
             .Title = "Select ADIF file to Process Path"
-            .InitialDirectory = Application.ExecutablePath
+            .InitialDirectory = AppPath
             .Filter = "ADIF (*.adi) | *.adi|All files (*.*)|*.*"
             .FileName = ""
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -292,7 +292,7 @@ Partial Public Class frmMain
                If SafeNativeMethods.DebugEnabled = True Then SaveSettings("CountnumRecordsinFile Start-False", filename, True)
                Dim allLines As String = System.IO.File.ReadAllText(filename)
                Dim newMatches As MatchCollection
-               newMatches = Regex.Matches(allLines, "(?=<CALL).+?(<EOR>)", RegexOptions.IgnoreCase)
+               newMatches = Regex.Matches(allLines, "(?=<CALL).+?(<EOR>)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
                CountnumRecordsinFile = newMatches.Count
 
@@ -306,7 +306,7 @@ Partial Public Class frmMain
                If SafeNativeMethods.DebugEnabled = True Then SaveSettings("CountnumRecordsinFile Start-True", filename, True)
                Dim allLines As String = System.IO.File.ReadAllText(filename)
                Dim newMatches As MatchCollection
-               newMatches = Regex.Matches(allLines, "(?=<CALL).+?(<EOR>)", RegexOptions.IgnoreCase)
+               newMatches = Regex.Matches(allLines, "(?=<CALL).+?(<EOR>)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
                CountnumRecordsinFile = newMatches.Count
 
@@ -419,15 +419,18 @@ Oops:
             Dim sr As System.IO.StreamReader
             s = wc.OpenRead(UpdateUrl)
             sr = New System.IO.StreamReader(s)
-            sb.Append(sr.ReadLine)
-
-            sr.Close()
+            Try
+                sb.Append(sr.ReadLine)
+            Finally
+                sr.Close()
+                wc.Dispose()
+            End Try
 
             NewVersion = sb.ToString
             NewVersion = Trim(Replace(NewVersion, ".", ""))
 
             'Perform simple version check.
-            If NewVersion <= CurrentVersion Or IsNumeric(NewVersion) = False Then
+            If Val(NewVersion) <= Val(CurrentVersion) Or IsNumeric(NewVersion) = False Then
                 Panel1.Text = "There is no Update available!"
 
             Else
