@@ -14,7 +14,7 @@ Partial Public Class frmMain
     Private QsosBundled As Integer
     Private BundlesUploaded As Integer
     Private BundleUploadSize As Integer
-    Private CurrnetBundlesQsosFilemane As String
+    Private CurrentBundledQsosFilename As String
     Private N1MMData As New DataSet
     Private Shared HostIP As IPAddress = IPAddress.Any
     Public AppPath As String
@@ -24,10 +24,10 @@ Partial Public Class frmMain
     Public ThreadReceive As Thread
     Private SocketNO As Integer
 
-    Private Sub ProcessXMLString1(ByVal XMLString As String)
+    Private Sub ProcessReplaceXMLString(ByVal XMLString As String)
         Dim fqrg As String
         Dim fband As String
-        Dim n1mmVersion As String = ""
+        Dim txFreq As String = ""
         Dim frcvfreq As String
         Dim qtime As String
         Dim qdate As String
@@ -52,14 +52,14 @@ Partial Public Class frmMain
             AppendField("RST_SENT", N1MMField(row, "snt"))
 
             N1MMBand = N1MMField(row, "band")
-            n1mmVersion = N1MMField(row, "txfreq")
+            txFreq = N1MMField(row, "txfreq")
             If N1MMBand = "1.8" Or N1MMBand = "3.5" Or N1MMBand = "7" Or N1MMBand = "14" Or N1MMBand = "18" Or _
                 N1MMBand = "21" Or N1MMBand = "24" Or N1MMBand = "28" Or N1MMBand = "50" Or N1MMBand = "144" Or _
                 N1MMBand = "222" Or N1MMBand = "420" Then
                 fqrg = FixFrequencyN1MM(N1MMField(row, "txfreq"))
                 fband = ConvertN1MMBand(N1MMBand)
                 frcvfreq = FixFrequencyN1MM(N1MMField(row, "rxfreq"))
-            ElseIf N1MMBand = "10" And Strings.Left(n1mmVersion, 2) = "10" Then
+            ElseIf N1MMBand = "10" And Strings.Left(txFreq, 2) = "10" Then
                 'Assume this is New N1MM Version 10-12 means 10 Meters
                 fqrg = FixFrequencyN1MM(N1MMField(row, "txfreq"))
                 fband = ConvertN1MMBand(N1MMBand)
@@ -389,7 +389,7 @@ Partial Public Class frmMain
             Case InStr(Message, "contactinfo") > 0
                 ProcessXMLString(Message)
             Case InStr(Message, "contactreplace") > 0
-                ProcessXMLString1(Message)
+                ProcessReplaceXMLString(Message)
             ' Deletions are matched so that they fall into no other case, and they are then
             ' ignored.
             Case InStr(Message, "contactdelete") > 0
@@ -535,8 +535,8 @@ Partial Public Class frmMain
         Dim fs As FileStream = Nothing
 
         Try
-            If Len(CurrnetBundlesQsosFilemane) > 0 Then
-                BundledQsosFileName = CurrnetBundlesQsosFilemane
+            If Len(CurrentBundledQsosFilename) > 0 Then
+                BundledQsosFileName = CurrentBundledQsosFilename
                 ' The current bundle name is saved so that a restart keeps appending to the same
                 ' file.
                 SaveSettings("CurrentBundledQsosFilename", BundledQsosFileName, False)
@@ -547,7 +547,7 @@ Partial Public Class frmMain
                 ' date and ".ADI".
                 BundledQsosFileName = AppPath & "\" & "Bundle" & BundlesUploaded + 1 & txtClubLogCallsign.Text & lcurrentDate & ".ADI"
                 SaveSettings("CurrentBundledQsosFilename", BundledQsosFileName, False)
-                CurrnetBundlesQsosFilemane = BundledQsosFileName
+                CurrentBundledQsosFilename = BundledQsosFileName
             End If
 
 
@@ -597,7 +597,7 @@ Partial Public Class frmMain
                         My.Computer.FileSystem.RenameFile(BundledQsosFileName, lNewADIFPathName)
                         ' Clearing the name makes the next QSO start a new file. That file is numbered
                         ' from the incremented BundlesUploaded.
-                        CurrnetBundlesQsosFilemane = ""
+                        CurrentBundledQsosFilename = ""
                         SaveSettings("CurrentBundledQsosFilename", "", False)
                         BundledQsosFileName = ""
                     Else

@@ -58,8 +58,8 @@ Partial Class frmMain
         Me.ClubLog = New System.Windows.Forms.TabPage()
         Me.chkEnableClublogAuto = New System.Windows.Forms.CheckBox()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.cmbProcessandUpload = New System.Windows.Forms.Button()
-        Me.cmbBrowseforUploadADIF = New System.Windows.Forms.Button()
+        Me.cmdProcessandUpload = New System.Windows.Forms.Button()
+        Me.cmdBrowseforUploadADIF = New System.Windows.Forms.Button()
         Me.Label6 = New System.Windows.Forms.Label()
         Me.txtUploadADIFPathClubLog = New System.Windows.Forms.TextBox()
         Me.fraClubLog = New System.Windows.Forms.GroupBox()
@@ -86,7 +86,7 @@ Partial Class frmMain
         Me.chkWebsitePasswordProtected = New System.Windows.Forms.CheckBox()
         Me.GroupBox5 = New System.Windows.Forms.GroupBox()
         Me.cmdUploadtoWebsite = New System.Windows.Forms.Button()
-        Me.cmbBrowseforUploadADIF2 = New System.Windows.Forms.Button()
+        Me.cmdBrowseforUploadADIF2 = New System.Windows.Forms.Button()
         Me.txtWebsiteUploadFilePath = New System.Windows.Forms.TextBox()
         Me.Label13 = New System.Windows.Forms.Label()
         Me.GroupBox4 = New System.Windows.Forms.GroupBox()
@@ -333,8 +333,8 @@ Partial Class frmMain
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.cmbProcessandUpload)
-        Me.GroupBox1.Controls.Add(Me.cmbBrowseforUploadADIF)
+        Me.GroupBox1.Controls.Add(Me.cmdProcessandUpload)
+        Me.GroupBox1.Controls.Add(Me.cmdBrowseforUploadADIF)
         Me.GroupBox1.Controls.Add(Me.Label6)
         Me.GroupBox1.Controls.Add(Me.txtUploadADIFPathClubLog)
         Me.GroupBox1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -345,25 +345,25 @@ Partial Class frmMain
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Manual ClubLog Upload"
         '
-        'cmbProcessandUpload
+        'cmdProcessandUpload
         '
-        Me.cmbProcessandUpload.Location = New System.Drawing.Point(90, 68)
-        Me.cmbProcessandUpload.Name = "cmbProcessandUpload"
-        Me.cmbProcessandUpload.Size = New System.Drawing.Size(128, 35)
-        Me.cmbProcessandUpload.TabIndex = 3
-        Me.cmbProcessandUpload.Text = "Process and Upload to Club Log"
-        Me.cmbProcessandUpload.UseVisualStyleBackColor = True
+        Me.cmdProcessandUpload.Location = New System.Drawing.Point(90, 68)
+        Me.cmdProcessandUpload.Name = "cmdProcessandUpload"
+        Me.cmdProcessandUpload.Size = New System.Drawing.Size(128, 35)
+        Me.cmdProcessandUpload.TabIndex = 3
+        Me.cmdProcessandUpload.Text = "Process and Upload to Club Log"
+        Me.cmdProcessandUpload.UseVisualStyleBackColor = True
         '
-        'cmbBrowseforUploadADIF
+        'cmdBrowseforUploadADIF
         '
-        Me.cmbBrowseforUploadADIF.Location = New System.Drawing.Point(291, 43)
-        Me.cmbBrowseforUploadADIF.Margin = New System.Windows.Forms.Padding(0)
-        Me.cmbBrowseforUploadADIF.Name = "cmbBrowseforUploadADIF"
-        Me.cmbBrowseforUploadADIF.Size = New System.Drawing.Size(28, 19)
-        Me.cmbBrowseforUploadADIF.TabIndex = 2
-        Me.cmbBrowseforUploadADIF.Text = "..."
-        Me.cmbBrowseforUploadADIF.TextAlign = System.Drawing.ContentAlignment.TopCenter
-        Me.cmbBrowseforUploadADIF.UseVisualStyleBackColor = True
+        Me.cmdBrowseforUploadADIF.Location = New System.Drawing.Point(291, 43)
+        Me.cmdBrowseforUploadADIF.Margin = New System.Windows.Forms.Padding(0)
+        Me.cmdBrowseforUploadADIF.Name = "cmdBrowseforUploadADIF"
+        Me.cmdBrowseforUploadADIF.Size = New System.Drawing.Size(28, 19)
+        Me.cmdBrowseforUploadADIF.TabIndex = 2
+        Me.cmdBrowseforUploadADIF.Text = "..."
+        Me.cmdBrowseforUploadADIF.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.cmdBrowseforUploadADIF.UseVisualStyleBackColor = True
         '
         'Label6
         '
@@ -594,7 +594,7 @@ Partial Class frmMain
         '
         Me.GroupBox5.BackColor = System.Drawing.SystemColors.ButtonFace
         Me.GroupBox5.Controls.Add(Me.cmdUploadtoWebsite)
-        Me.GroupBox5.Controls.Add(Me.cmbBrowseforUploadADIF2)
+        Me.GroupBox5.Controls.Add(Me.cmdBrowseforUploadADIF2)
         Me.GroupBox5.Controls.Add(Me.txtWebsiteUploadFilePath)
         Me.GroupBox5.Controls.Add(Me.Label13)
         Me.GroupBox5.ForeColor = System.Drawing.Color.Black
@@ -614,15 +614,15 @@ Partial Class frmMain
         Me.cmdUploadtoWebsite.Text = "Process and Upload to Website"
         Me.cmdUploadtoWebsite.UseVisualStyleBackColor = True
         '
-        'cmbBrowseforUploadADIF2
+        'cmdBrowseforUploadADIF2
         '
-        Me.cmbBrowseforUploadADIF2.Location = New System.Drawing.Point(329, 36)
-        Me.cmbBrowseforUploadADIF2.Name = "cmbBrowseforUploadADIF2"
-        Me.cmbBrowseforUploadADIF2.Size = New System.Drawing.Size(33, 22)
-        Me.cmbBrowseforUploadADIF2.TabIndex = 13
-        Me.cmbBrowseforUploadADIF2.Tag = "2"
-        Me.cmbBrowseforUploadADIF2.Text = ". . ."
-        Me.cmbBrowseforUploadADIF2.UseVisualStyleBackColor = True
+        Me.cmdBrowseforUploadADIF2.Location = New System.Drawing.Point(329, 36)
+        Me.cmdBrowseforUploadADIF2.Name = "cmdBrowseforUploadADIF2"
+        Me.cmdBrowseforUploadADIF2.Size = New System.Drawing.Size(33, 22)
+        Me.cmdBrowseforUploadADIF2.TabIndex = 13
+        Me.cmdBrowseforUploadADIF2.Tag = "2"
+        Me.cmdBrowseforUploadADIF2.Text = ". . ."
+        Me.cmdBrowseforUploadADIF2.UseVisualStyleBackColor = True
         '
         'txtWebsiteUploadFilePath
         '

@@ -30,7 +30,7 @@ Partial Public Class frmMain
     Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
     Friend WithEvents cmdUploadtoWebsite As System.Windows.Forms.Button
-    Friend WithEvents cmbBrowseforUploadADIF2 As System.Windows.Forms.Button
+    Friend WithEvents cmdBrowseforUploadADIF2 As System.Windows.Forms.Button
     Friend WithEvents Label13 As System.Windows.Forms.Label
 
 
@@ -259,7 +259,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub cmbBrowseforUploadADIF_Click(sender As Object, e As EventArgs) Handles cmbBrowseforUploadADIF.Click
+    Private Sub cmdBrowseforUploadADIF_Click(sender As Object, e As EventArgs) Handles cmdBrowseforUploadADIF.Click
 
         Try
 
@@ -284,7 +284,7 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub cmbProcessandUpload_Click(sender As Object, e As EventArgs) Handles cmbProcessandUpload.Click
+    Private Sub cmdProcessandUpload_Click(sender As Object, e As EventArgs) Handles cmdProcessandUpload.Click
         Try
 
             ' Nothing is uploaded while the path box is empty.

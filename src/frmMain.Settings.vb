@@ -52,11 +52,11 @@ Partial Public Class frmMain
 
             BundlesUploaded = CInt(Val(GetSettings("BundledQsosUploaded", "0")))
             txtBundlesUploaded.Text = BundlesUploaded.ToString
-            CurrnetBundlesQsosFilemane = GetSettings("CurrentBundledQsosFilename", "")
+            CurrentBundledQsosFilename = GetSettings("CurrentBundledQsosFilename", "")
             ' When a bundle file is named, the count comes from the file itself rather than from
             ' the saved CurrentBundledQsos counter.
-            If Len(CurrnetBundlesQsosFilemane) > 0 Then
-                QsosBundled = CountBundledQsos(CurrnetBundlesQsosFilemane)
+            If Len(CurrentBundledQsosFilename) > 0 Then
+                QsosBundled = CountBundledQsos(CurrentBundledQsosFilename)
                 txtQsosBundled.Text = QsosBundled.ToString
             Else
                 QsosBundled = CInt(Val(GetSettings("CurrentBundledQsos", "0")))

@@ -42,11 +42,8 @@ Partial Public Class frmMain
     Friend WithEvents mnuShowResults As ToolStripMenuItem
     Friend WithEvents ClubLog As TabPage
     Friend WithEvents GroupBox1 As GroupBox
-    ''' <summary>
-    ''' This is a Button, despite the cmb prefix.
-    ''' </summary>
-    Friend WithEvents cmbProcessandUpload As Button
-    Friend WithEvents cmbBrowseforUploadADIF As Button
+    Friend WithEvents cmdProcessandUpload As Button
+    Friend WithEvents cmdBrowseforUploadADIF As Button
     Friend WithEvents Label6 As Label
     Friend WithEvents txtUploadADIFPathClubLog As TextBox
     Friend WithEvents fraClubLog As GroupBox

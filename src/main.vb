@@ -90,7 +90,7 @@ Partial Public Class frmMain
 
          Dim i As Integer
          For i = 0 To 64
-            MessageBufferArray(i) = New GrittyMessage
+            MessageBufferArray(i) = New BufferedMessage
             MessageBufferArray(i).Data = ""
             MessageBufferArray(i).Valid = False
          Next
@@ -255,7 +255,7 @@ Partial Public Class frmMain
       SaveSettings("WebsiteScriptPasswordName", txtWebsiteScriptPasswordName.Text, False)
    End Sub
 
-    Private Sub cmbBrowseforUploadADIF2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbBrowseforUploadADIF2.Click
+    Private Sub cmdBrowseforUploadADIF2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowseforUploadADIF2.Click
       Try
          With OpenFileDialog1
             .Title = "Select ADIF file to Process Path"
@@ -328,7 +328,7 @@ Partial Public Class frmMain
    Friend WithEvents DequeueBackupTimer As System.Windows.Forms.Timer
    Friend WithEvents DequeueTimer As System.Windows.Forms.Timer
    Dim DequeueinProgress As Boolean
-   Dim MessageBufferArray(64) As GrittyMessage
+   Dim MessageBufferArray(64) As BufferedMessage
    Dim MessageBufferOutPtr As Integer
    Dim MessageBufferInPtr As Integer
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
@@ -467,7 +467,7 @@ Oops:
 End Class
 
 
-Public Class GrittyMessage
+Public Class BufferedMessage
    Public Sub New()
       Data = ""
       Valid = False
