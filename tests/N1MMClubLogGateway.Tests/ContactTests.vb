@@ -1,4 +1,4 @@
-''' <summary>J2 listening, J3 contactinfo, J4 contactreplace and contactdelete, J5 batch, J6 auto upload off.</summary>
+''' <summary>Listening, contactinfo, contactreplace and contactdelete, batch upload, auto upload off.</summary>
 Public Class ContactTests
 
     Const Record As String = "<CALL:6>DL1ABC <RST_RCVD:3>599 <RST_SENT:3>599 <FREQ:8>14.02519 <BAND:2>20 <OPERATOR:4>W1AW <MODE:2>CW <QSO_DATE:8>20261215 <TIME_ON:6>184338 <STX:1>5 <SRX:2>12 <SRX_STRING:2>DL <PFX:3>DL1 <TX_PWR:2>-1 <FREQ_RX:8>14.02519 <EOR>"

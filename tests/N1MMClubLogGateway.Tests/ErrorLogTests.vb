@@ -1,4 +1,4 @@
-''' <summary>J12 Error Log menu, J13 error flash, and ErrorLog itself.</summary>
+''' <summary>The Error Log menu, the error flash, and ErrorLog itself.</summary>
 Public Class ErrorLogTests
 
     <Fact>

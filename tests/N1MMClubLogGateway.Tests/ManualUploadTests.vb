@@ -1,4 +1,4 @@
-''' <summary>J7: manual upload of an ADIF file from the setup tab.</summary>
+''' <summary>Manual upload of an ADIF file from the setup tab.</summary>
 Public Class ManualUploadTests
 
     Const Adif As String = "<CALL:5>G4XYZ <QSO_DATE:8>20261201 <TIME_ON:4>1200 <BAND:3>40m <MODE:3>SSB <EOR>" & vbCrLf

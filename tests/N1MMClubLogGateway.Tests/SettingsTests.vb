@@ -1,4 +1,4 @@
-''' <summary>J8 setup panel, J9 port box, J10 show results, J11 reset, J14 debug, and the settings store.</summary>
+''' <summary>The setup panel, port box, show results, reset, debug, and the settings store.</summary>
 Public Class SettingsTests
 
     Private Shared Sub ClickSetupButton(ByVal Form As N1MMClubLogGateway.frmMain)

@@ -1,4 +1,4 @@
-''' <summary>J1 start, J15 About, J16 update check.</summary>
+''' <summary>Start, About and the update check.</summary>
 Public Class StartTests
 
     <Fact>
