@@ -22,7 +22,6 @@ Partial Public Class frmMain
     Public RemoteIpEndPoint As IPEndPoint
 
     Public ThreadReceive As Thread
-    Private SocketNO As Integer
 
     Private Sub ProcessReplaceXMLString(ByVal XMLString As String)
         Dim fqrg As String
@@ -178,8 +177,6 @@ Partial Public Class frmMain
 
     Public Function UploadToClubLog() As Boolean
         Dim Response As Integer
-        Dim ResponseMessage As String
-        Dim ResponseStatus As Integer
         Dim lWebUrl As String = GetSettings("ClubLogURL", "https://clublog.org") & "/putlogs.php"
         Dim lResponseCode As String
         Dim lOKreponseReceived As Boolean = False
@@ -234,34 +231,31 @@ Partial Public Class frmMain
                 ' The string is converted to a number for this comparison. Other 2xx codes, such
                 ' as 201, take the error branch.
                 If lResponseCode <> 200 Then
-                    ResponseMessage = response_text
-                    ResponseStatus = MsgBox("An Error has occured in uploading your file to the Club Log Server." & vbCrLf & "Please wait for a few minutes and try the upload again." & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
+                    MsgBox("An Error has occured in uploading your file to the Club Log Server." & vbCrLf & "Please wait for a few minutes and try the upload again." & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
                     Panel1.Text = "Uploading Data Returned Error's"
-                    ErrorLog("Club Log Error Message Returned", Str(lResponseCode) & vbCrLf & ResponseMessage)
+                    ErrorLog("Club Log Error Message Returned", Str(lResponseCode) & vbCrLf & response_text)
                     mnuError.Visible = True
                     Exit Function
                 Else
-                    ResponseMessage = response_text
                     If ShowResults Then
-                        ResponseStatus = MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & ResponseMessage & vbCrLf & vbCrLf & "Please Note:" & vbCrLf & "You will receive an email from Club Log" & vbCrLf & "with the status of your upload if you have that option turned on at Club Log.")
+                        MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & response_text & vbCrLf & vbCrLf & "Please Note:" & vbCrLf & "You will receive an email from Club Log" & vbCrLf & "with the status of your upload if you have that option turned on at Club Log.")
                     End If
-                    If DebugEnabled Then SaveSettings("Club Log Return Message", ResponseMessage, True)
+                    If DebugEnabled Then SaveSettings("Club Log Return Message", response_text, True)
                     Panel1.Text = "Uploading Data Complete"
                 End If
             Else
                 If lResponseCode = "403" Then
-                    ResponseMessage = response_text
                     ' This text marks a file the server has already accepted. It is treated as a
                     ' notice, and the error menu is hidden.
-                    If InStr(ResponseMessage, "checksum duplicate") > 0 Then
+                    If InStr(response_text, "checksum duplicate") > 0 Then
                         Panel1.Text = "Duplicate Filename Detected!"
                         MsgBox("The Club Log returned that a file with this filename has already been uploaded." & vbCrLf & "Clublog no longer allows the same filename be uploaded to their servers. " & vbCrLf & "The upload has not taken place. Rename the file and try the upload again. " & vbCrLf)
-                        If DebugEnabled Then SaveSettings("Duplicate Filename Upload Message", ResponseMessage, True)
+                        If DebugEnabled Then SaveSettings("Duplicate Filename Upload Message", response_text, True)
                         Panel1.Text = ""
                         mnuError.Visible = False
                     Else
-                        MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & ResponseMessage & vbCrLf & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
-                        ErrorLog("Club Log Upload Error403", lResponseCode & vbCrLf & ResponseMessage)
+                        MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & response_text & vbCrLf & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
+                        ErrorLog("Club Log Upload Error403", lResponseCode & vbCrLf & response_text)
                         Panel1.Text = "Uploading Data Returned Error's"
                         mnuError.Visible = True
                     End If
@@ -269,9 +263,8 @@ Partial Public Class frmMain
                     ' file name.
                     Exit Function
                 Else
-                    ResponseMessage = response_text
-                    MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & ResponseMessage & vbCrLf & vbCrLf & "Please wait for a few minutes and try the upload again." & vbCrLf & " If the problem continues try going to the Club Log website" & vbCrLf & "and try uploading it there.." & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
-                    ErrorLog("Club Log Upload Error2", lResponseCode & vbCrLf & ResponseMessage)
+                    MsgBox("The Club Log Servers returned the following message:" & vbCrLf & vbCrLf & response_text & vbCrLf & vbCrLf & "Please wait for a few minutes and try the upload again." & vbCrLf & " If the problem continues try going to the Club Log website" & vbCrLf & "and try uploading it there.." & vbCrLf & "The error information has been saved to the ErrorLog.txt file.")
+                    ErrorLog("Club Log Upload Error2", lResponseCode & vbCrLf & response_text)
                     Panel1.Text = "Uploading Data Returned Error's"
                     Exit Function
                 End If
@@ -304,7 +297,6 @@ Partial Public Class frmMain
     End Function
 
     Private Sub Button_start_Click(sender As Object, e As EventArgs) Handles Button_start.Click
-        Dim LocalHostEndPoint As IPEndPoint
 
         Try
             If Button_start.Text = "Start" Then
@@ -324,11 +316,8 @@ Partial Public Class frmMain
 
                 txtResult.AppendText("Start : " & Now() & ":" & Now().Millisecond & " - IP:" & HostIP.ToString() & vbCrLf)
 
-                SocketNO = UDPPort
-                ' The client binds the port on all local addresses. LocalHostEndPoint is built but
-                ' not used for binding.
-                receivingUdpClient = New UdpClient(SocketNO)
-                LocalHostEndPoint = New IPEndPoint(HostIP, UDPPort)
+                ' The client binds the port on all local addresses.
+                receivingUdpClient = New UdpClient(UDPPort)
 
                 ThreadReceive = New Thread(New ThreadStart(AddressOf ReceiveMessages))
                 ThreadReceive.Start()
@@ -529,10 +518,7 @@ Partial Public Class frmMain
     Public Sub BundleQsos()
         Dim BundledQsosFileName As String
         Dim lNewADIFPathName As String = ""
-        Dim FirstQsoRecordinBundle As Boolean = True
-        Dim NewFileRecord As String = ""
         Dim sw As StreamWriter
-        Dim fs As FileStream = Nothing
 
         Try
             If Len(CurrentBundledQsosFilename) > 0 Then
@@ -551,13 +537,11 @@ Partial Public Class frmMain
             End If
 
 
-            NewFileRecord = LogRecord
-
             If Not File.Exists(BundledQsosFileName) Then
                 Try
                     'write the first qso to this new bundled qso file
                     sw = File.CreateText(BundledQsosFileName)
-                    sw.WriteLine(NewFileRecord)
+                    sw.WriteLine(LogRecord)
                     sw.Close()
                     QsosBundled = QsosBundled + 1
                     txtQsosBundled.Text = Str(QsosBundled)
@@ -572,7 +556,7 @@ Partial Public Class frmMain
             Else
                 'File exists so just append the qso to it
                 sw = File.AppendText(BundledQsosFileName)
-                sw.WriteLine(NewFileRecord)
+                sw.WriteLine(LogRecord)
                 sw.Close()
                 QsosBundled = QsosBundled + 1
 

@@ -94,12 +94,9 @@ Partial Public Class frmMain
 
     Public Sub CheckforInIfile()
 
-        Dim strDocPath As String
         Dim mydata As String
 
         Try
-
-            strDocPath = IniFilename
 
             ' These are the default settings. The last line has no trailing line break.
             mydata = "[Settings]" & vbCrLf
@@ -125,13 +122,11 @@ Partial Public Class frmMain
 
             ' Dir$ returns "" when the file is missing, so an existing settings file is never
             ' overwritten.
-            If Dir$(strDocPath) = "" Then   ' if file doesn't exist
-                Using outfile As New StreamWriter(strDocPath)
+            If Dir$(IniFilename) = "" Then   ' if file doesn't exist
+                Using outfile As New StreamWriter(IniFilename)
                     outfile.Write(mydata)
                 End Using
             End If
-
-            mydata = ""
 
 
         Catch ex As Exception
@@ -176,7 +171,7 @@ Partial Public Class frmMain
             d.Method = "POST"
             d.ContentType = "application/x-www-form-urlencoded"
             ' Each field is URL-encoded, so "+", "&" and "%" in a value reach the server as typed.
-            PostString = "email=" & System.Net.WebUtility.UrlEncode(txtClubLogEmailAddress.Text) & "&password=" & System.Net.WebUtility.UrlEncode(txtClubLogPassword.Text) & "&callsign=" & System.Net.WebUtility.UrlEncode(txtClubLogCallsign.Text) & "&api=YOUR_CLUBLOG_API_KEY&adif=" & System.Net.WebUtility.UrlEncode(LogRecord)
+            PostString = "email=" & System.Net.WebUtility.UrlEncode(txtClubLogEmailAddress.Text) & "&password=" & System.Net.WebUtility.UrlEncode(txtClubLogPassword.Text) & "&callsign=" & System.Net.WebUtility.UrlEncode(txtClubLogCallsign.Text) & "&api=" & ClubLogAPIKey & "&adif=" & System.Net.WebUtility.UrlEncode(LogRecord)
 
             If SafeNativeMethods.DebugEnabled Then SaveSettings("Post String Sent to ClubLog  -> ", HidePassword(PostString), True)
 
@@ -208,7 +203,7 @@ Partial Public Class frmMain
             If SafeNativeMethods.DebugEnabled Then SaveSettings("ReadStream set  -> ", "", True)
 
             Try
-                XMLresponse = (readStream2.ReadToEnd()).ToString
+                XMLresponse = readStream2.ReadToEnd()
             Finally
                 respose2.Close()
                 readStream2.Close()
@@ -299,7 +294,6 @@ Partial Public Class frmMain
 
         Dim fs As System.IO.FileStream = Nothing
         Dim LogEntry As String
-        Dim errorFileName As String
 
         Try
 
@@ -307,15 +301,13 @@ Partial Public Class frmMain
             ' report start and end markers.
             LogEntry = "----------" & vbCrLf & Now() & " - " & Title & vbCrLf & " =Error Report= " & vbCrLf & Setting & vbCrLf & " =Error Report End= " & vbCrLf
 
-            errorFileName = ErrorLogFilename
-
             ' The file is created first and then appended to. Both branches write the same entry.
-            If Not System.IO.File.Exists(errorFileName) Then
+            If Not System.IO.File.Exists(ErrorLogFilename) Then
                 Try
-                    fs = System.IO.File.Create(errorFileName)
+                    fs = System.IO.File.Create(ErrorLogFilename)
                     fs.Close()
 
-                    Dim sw As StreamWriter = File.AppendText(errorFileName)
+                    Dim sw As StreamWriter = File.AppendText(ErrorLogFilename)
 
                     sw.WriteLine(LogEntry)
                     sw.Close()
@@ -323,7 +315,7 @@ Partial Public Class frmMain
                     MsgBox("Error Creating Log File. " & ex.ToString)
                 End Try
             Else
-                Dim sw As StreamWriter = File.AppendText(errorFileName)
+                Dim sw As StreamWriter = File.AppendText(ErrorLogFilename)
                 sw.WriteLine(LogEntry)
                 sw.Close()
             End If

@@ -302,7 +302,6 @@ Partial Public Class frmMain
     Public Function GetSettings(ByVal Key As String, ByVal def As String) As String
         Dim TmpStr As String
         Try
-            TmpStr = ""
             TmpStr = SafeNativeMethods.ReadIni(IniFilename, "Settings", Key, def)
             'Section is Settings
             If TmpStr = "" Then
@@ -342,15 +341,13 @@ Partial Public Class frmMain
     ''' apostrophe are written only when the file does not yet exist.
     ''' </summary>
     Public Sub NonUploadedQsosLog()
-        Dim TmpStr As String
         Dim FlagNewFile As Boolean = True
         Dim RecordTitle As String = ""
         Dim VarOutputFile As StreamWriter
         Dim fs As FileStream = Nothing
 
         Try
-            TmpStr = NonUploadedQsosLogFilename
-            If Dir(TmpStr) <> "" Then FlagNewFile = False
+            If Dir(NonUploadedQsosLogFilename) <> "" Then FlagNewFile = False
 
             If FlagNewFile Then
                 RecordTitle = "'The qso's listed below were not uploaded to ClubLog due to an error occuring or Auto Uploading being turned off ." & vbCrLf & "'You should manually upload this file to ClubLog." & vbCrLf
@@ -359,18 +356,18 @@ Partial Public Class frmMain
                 RecordTitle = LogRecord
             End If
 
-            If Not File.Exists(TmpStr) Then
+            If Not File.Exists(NonUploadedQsosLogFilename) Then
                 Try
-                    fs = File.Create(TmpStr)
+                    fs = File.Create(NonUploadedQsosLogFilename)
                     fs.Close()
-                    VarOutputFile = File.AppendText(TmpStr)
+                    VarOutputFile = File.AppendText(NonUploadedQsosLogFilename)
                     VarOutputFile.WriteLine(RecordTitle)
                     VarOutputFile.Close()
                 Catch ex As Exception
                     MsgBox("Error writting to Debug file")
                 End Try
             Else
-                VarOutputFile = File.AppendText(TmpStr)
+                VarOutputFile = File.AppendText(NonUploadedQsosLogFilename)
                 VarOutputFile.WriteLine(RecordTitle)
                 VarOutputFile.Close()
             End If
@@ -462,7 +459,7 @@ Partial Public Class frmMain
         Dim TmpStr = AppPath & "\ErrorLog.txt"
         Try
             ' Only ErrorLog.txt is removed. The not-uploaded QSO file is kept.
-            If File.Exists(TmpStr) Then Kill(AppPath & "\ErrorLog.txt")
+            If File.Exists(TmpStr) Then Kill(TmpStr)
             mnuError.Visible = False
             Panel1.Text = ""
         Catch ex As Exception
@@ -477,7 +474,7 @@ Partial Public Class frmMain
             mnuDebugOff.Checked = True
             SafeNativeMethods.DebugEnabled = False
             SaveSettings("Debug", CStr(SafeNativeMethods.DebugEnabled))
-            SaveSettings("Version", Application.ProductVersion.ToString)
+            SaveSettings("Version", Application.ProductVersion)
         Catch ex As Exception
             Call ErrorLog("Error - mnuDebugOff_Click", Err.Description & "   " & Err.Erl)
             Exit Sub
@@ -492,7 +489,7 @@ Partial Public Class frmMain
             mnuDebugOn.Checked = True
             SafeNativeMethods.DebugEnabled = True
             SaveSettings("Debug", CStr(SafeNativeMethods.DebugEnabled))
-            SaveSettings("Version", Application.ProductVersion.ToString)
+            SaveSettings("Version", Application.ProductVersion)
         Catch ex As Exception
             Call ErrorLog("Error - mnuDebugOn_Click", Err.Description & "   " & Err.Erl)
             Exit Sub
@@ -504,7 +501,6 @@ Partial Public Class frmMain
         Try
 
             If File.Exists(TmpStr) Then
-                Dim myProcess = New Process
                 ' Process.Start with a file path opens the file in the program associated with its
                 ' extension.
                 Process.Start(TmpStr)
@@ -520,7 +516,6 @@ Partial Public Class frmMain
         Try
 
             If File.Exists(TmpStr) Then
-                Dim myProcess = New Process
                 Process.Start(TmpStr)
             End If
         Catch ex As Exception

@@ -281,9 +281,6 @@ Partial Public Class frmMain
 
       Try
 
-         Dim RecordsProcessed As Long = 0
-
-
          Select Case CLTest
 
             Case False
@@ -298,8 +295,6 @@ Partial Public Class frmMain
 
                If SafeNativeMethods.DebugEnabled = True Then SaveSettings("CountnumRecordsinFile Finish Records processed", Str(CountnumRecordsinFile), True)
 
-               RecordsProcessed = CountnumRecordsinFile
-
             Case True
 
 
@@ -312,15 +307,13 @@ Partial Public Class frmMain
 
                If SafeNativeMethods.DebugEnabled = True Then SaveSettings("CountnumRecordsinFile Finish Records processed ClubLogRealTimeCheck", Str(CountnumRecordsinFile), True)
 
-               RecordsProcessed = CountnumRecordsinFile
-
 
             Case Else
 
                CountnumRecordsinFile = 0
          End Select
       Catch ex As Exception
-         Call ErrorLog("Error- Main.CountnumRecordsinFile", ex.Message & vbCrLf & ex.StackTrace.ToString)
+         Call ErrorLog("Error- Main.CountnumRecordsinFile", ex.Message & vbCrLf & ex.StackTrace)
          CountnumRecordsinFile = 0
       End Try
    End Function
@@ -402,7 +395,6 @@ Oops:
 
     Sub CheckforUpdate()
         Try
-            Dim strmsg As String
             Dim CurrentVersion As String
             Dim NewVersion As String
             Dim answer As Integer
@@ -413,20 +405,16 @@ Oops:
             CurrentVersion = Application.ProductVersion
             CurrentVersion = Trim(Replace(CurrentVersion, ".", ""))
 
-            Dim sb As New System.Text.StringBuilder
             Dim wc As New System.Net.WebClient
-            Dim s As System.IO.Stream
             Dim sr As System.IO.StreamReader
-            s = wc.OpenRead(UpdateUrl)
-            sr = New System.IO.StreamReader(s)
+            sr = New System.IO.StreamReader(wc.OpenRead(UpdateUrl))
             Try
-                sb.Append(sr.ReadLine)
+                NewVersion = sr.ReadLine
             Finally
                 sr.Close()
                 wc.Dispose()
             End Try
 
-            NewVersion = sb.ToString
             NewVersion = Trim(Replace(NewVersion, ".", ""))
 
             'Perform simple version check.
