@@ -527,7 +527,7 @@ Partial Public Class frmMain
 
     Private Sub ProcessXMLString(ByVal XMLString As String)
 
-        Dim TmpStr, DateFld, TimeFld As String
+        Dim RxFrequency, DateFld, TimeFld As String
         Dim LogTimeStamp As String = ""
         Dim ModifiedN1MMBand As String = ""
         Dim WorkingFrequency = ""
@@ -575,15 +575,15 @@ Partial Public Class frmMain
                         N1MMBand = "144" Or N1MMBand = "222" Or N1MMBand = "420" Then
                 WorkingFrequency = FixFrequencyN1MM(N1MMField(r, "txfreq"))
                 ModifiedN1MMBand = ConvertN1MMBand(N1MMBand)
-                TmpStr = FixFrequencyN1MM(N1MMField(r, "rxfreq"))
+                RxFrequency = FixFrequencyN1MM(N1MMField(r, "rxfreq"))
             ElseIf N1MMBand = "10" And Strings.Left(LogTimeStamp, 2) = "10" Then
                 WorkingFrequency = FixFrequencyN1MM(N1MMField(r, "txfreq"))
                 ModifiedN1MMBand = ConvertN1MMBand(N1MMBand)
-                TmpStr = FixFrequencyN1MM(N1MMField(r, "rxfreq"))
+                RxFrequency = FixFrequencyN1MM(N1MMField(r, "rxfreq"))
             Else
                 WorkingFrequency = FixFrequency(N1MMField(r, "txfreq"))
                 ModifiedN1MMBand = N1MMBand
-                TmpStr = FixFrequency(N1MMField(r, "rxfreq"))
+                RxFrequency = FixFrequency(N1MMField(r, "rxfreq"))
             End If
 
             AppendField("FREQ", WorkingFrequency)
@@ -608,7 +608,7 @@ Partial Public Class frmMain
             AppendField("SRX_STRING", N1MMField(r, "exchange1"))
             AppendField("PFX", N1MMField(r, "wpxprefix"))
             AppendField("TX_PWR", "-1")
-            AppendField("FREQ_RX", TmpStr)
+            AppendField("FREQ_RX", RxFrequency)
 
 
             LogRecord += "<EOR>"
